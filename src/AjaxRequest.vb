@@ -8,7 +8,7 @@ Imports Cylaza.Mediware.CAS.Domain
 Public Class AjaxRequest
     Inherits System.Web.UI.Page
 
-    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim html As New StringBuilder("<table border=""1"">")
         Select Case Request("ReqType")
             Case "EMR_GetPendingInvestigation"
