@@ -12,7 +12,7 @@ pg_ctlcluster 15 main status >/dev/null || pg_ctlcluster 15 main start
 sql() { su postgres -c "psql -qtAc \"$1\""; }
 [ "$(sql "SELECT 1 FROM pg_roles WHERE rolname = 'emr'")" = 1 ] || sql "CREATE ROLE emr LOGIN PASSWORD 'emr'"
 [ "$(sql "SELECT 1 FROM pg_database WHERE datname = 'emr'")" = 1 ] || sql "CREATE DATABASE emr OWNER emr"
-PGPASSWORD=emr psql -h 127.0.0.1 -U emr -d emr -qf src/schema.sql
+PGPASSWORD=emr PGOPTIONS='--client-min-messages=warning' psql -h 127.0.0.1 -U emr -d emr -qf src/schema.sql
 setsid fastcgi-mono-server4 /applications=/:"$PWD/site" /socket=tcp:127.0.0.1:$((PORT + 1)) >"$RUN_DIR/mono.log" 2>&1 &
 echo $! >"$RUN_DIR/mono.pid"
 sed "s/FASTCGI_PORT/$((PORT + 1))/; s/PORT/$PORT/; s|SITE|$PWD/site|" nginx.conf >"$RUN_DIR/nginx.conf"
