@@ -7,5 +7,5 @@ export PORT=${PORT:-8090} RUN_DIR=/tmp/investigation-reports-test-$$
 trap 'kill $(cat "$RUN_DIR"/*.pid) 2>/dev/null; rm -rf "$RUN_DIR"' EXIT
 ./run.sh
 dotnet build tests/Tests.vbproj -nologo -v q
-SITE_URL=http://127.0.0.1:$PORT mono "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
-    tests/bin/Debug/net48/Tests.dll
+packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')
+SITE_URL=http://127.0.0.1:$PORT mono "$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" tests/bin/Debug/net48/Tests.dll
