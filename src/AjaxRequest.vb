@@ -30,8 +30,9 @@ Public Class AjaxRequest
                         DateParam("Tdate", Date.MaxValue)).Rows
                     Dim test As String = HttpUtility.HtmlEncode(dr("pd_desc"))
                     If Not IsDBNull(dr("do_code")) Then
-                        test = "<a href=""#"" onclick=""ShowChart('" & HttpUtility.HtmlAttributeEncode(HttpUtility.JavaScriptStringEncode(dr("pd_code")) &
-                               "', '" & HttpUtility.JavaScriptStringEncode(dr("pd_desc"))) & "'); return false;"">" & test & "</a>"
+                        Dim chart As String = "ShowChart('" & HttpUtility.JavaScriptStringEncode(dr("pd_code")) & "', '" &
+                                              HttpUtility.JavaScriptStringEncode(dr("pd_desc")) & "'); return false;"
+                        test = "<a href=""#"" onclick=""" & HttpUtility.HtmlAttributeEncode(chart) & """>" & test & "</a>"
                     End If
                     html.Append("<tr><td>" & test & "</td><td>" & Format(dr("bmd_coll"), "dd/MM/yyyy HH:mm") & "</td><td>" & dr("result") &
                                 "</td><td>" & dr("tsn_from_norm") & " - " & dr("tsn_to_norm") & "</td></tr>")

@@ -117,7 +117,7 @@ Public Class SiteTests
         Assert.Matches("02/12/2026.*03/12/2026.*04/12/2026", byDate)
         Assert.DoesNotMatch("30/11|29/11", byDate)
         ' Only the favourite test opens the chart.
-        Assert.Equal(2, Regex.Matches(byDate, "ShowChart\('HB").Count)
+        Assert.Equal(2, Regex.Matches(byDate, "ShowChart\(&#39;HB&#39;").Count)
         Assert.Contains("<td>Sodium</td>", byDate)
         ' The admission from its date; one test of any date.
         Dim admission As String = GetPage(list & "&IpNo=I2&AdmitDate=03/12/2026&OPIP=IP")
