@@ -17,4 +17,6 @@ setsid fastcgi-mono-server4 /applications=/:"$PWD/site" /socket=tcp:127.0.0.1:$(
 echo $! >"$RUN_DIR/mono.pid"
 sed "s/FASTCGI_PORT/$((PORT + 1))/; s/PORT/$PORT/; s|SITE|$PWD/site|" nginx.conf >"$RUN_DIR/nginx.conf"
 nginx -c "$RUN_DIR/nginx.conf" -g "pid $RUN_DIR/nginx.pid; error_log $RUN_DIR/nginx.log;" 2>>"$RUN_DIR/nginx.log"
+# The first request waits for Mono to start the application.
+for i in $(seq 60); do curl -sf -o /dev/null "http://127.0.0.1:$PORT/Login.aspx" && break || sleep 1; done
 echo "http://127.0.0.1:$PORT/EMR/InvestigationReports.aspx?pt_no=P1&DoCode=D1&IpNo=IP1&AdmitDate=$(date +%d/%m/%Y)"

@@ -14,7 +14,7 @@ Namespace Cylaza.Mediware.CAS.Domain
         ' Runs a query whose values are passed as the parameters @p0, @p1, ...
         Public Shared Function GetTable(ByVal sql As String, ByVal ParamArray values() As Object) As DataTable
             Dim dt As New DataTable()
-            Using cmd As New NpgsqlCommand(sql, New NpgsqlConnection(WebConfigurationManager.ConnectionStrings("EMR").ConnectionString))
+            Using cn As New NpgsqlConnection(WebConfigurationManager.ConnectionStrings("EMR").ConnectionString), cmd As New NpgsqlCommand(sql, cn)
                 For i As Integer = 0 To values.Length - 1
                     cmd.Parameters.AddWithValue("p" & i, values(i))
                 Next
