@@ -7,8 +7,11 @@ Imports Cylaza.Mediware.CAS.Domain
 ' AjaxRequest.aspx: the HTML lists that the Investigation Reports page loads into its divs, by ReqType.
 Public Class AjaxRequest
     Inherits System.Web.UI.Page
+    Implements System.Web.SessionState.IRequiresSessionState
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim objDB As New GenFunction
+        objDB.CheckSession()
         Dim html As New StringBuilder("<table border=""1"">")
         Select Case Request("ReqType")
             Case "EMR_GetPendingInvestigation"

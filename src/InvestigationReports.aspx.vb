@@ -50,7 +50,7 @@ Public Class EMR_InvestigationReports
         ScriptManager.RegisterClientScriptBlock(DirectCast(Me, Page), Me.[GetType](), Date.Now.ToString("yyyyMMddHHmmss") + CStr(Rnd(1500)), Script, True)
     End Sub
 
-    <WebMethod()>
+    <WebMethod(EnableSession:=True)>
     Public Shared Function LabResultChart(ByVal paramData As Dictionary(Of String, String)) As String
         Dim objLabResultBLL As New LabResultBLL()
         Dim dtLabResult As New DataTable()
@@ -68,13 +68,14 @@ Public Class EMR_InvestigationReports
         Dim DNormalEnd As String = ""
         Dim DAbnormalEnd As String = ""
         Dim FilterExpression As String = ""
+        objDB.CheckSession()
         dtLabResult = objLabResultBLL.FavouriteProcResult(paramData("doCode"), paramData("pt_no"))
         FilterExpression = "pd_code = '" & Replace(CStr(paramData("PdCode")), "'", "''") & "'"
         If dtLabResult.Select(FilterExpression).Count > 0 Then
             dtTemp = dtLabResult.Select(FilterExpression).CopyToDataTable
             If dtTemp.Select("").Length > 0 Then
-                strBuilder.Append("<chart palette='2'  caption='" & CStr(paramData("Desc")) & "' hovercapbg='FFCCFF' toolTipBorder='FFFF99' divLineColor='FFFFFF' divLineAlpha='80' bgcolor='FFFFFF' showShadow='2' showValues='0' canvasBgColor='FFFFFF' canvasBorderColor='FFFFFF' canvasBorderThickness='1' canvasBaseColor='FFFFFF' zeroPlaneColor='FFFFFF' canvasBaseAlpha='50' divLineIsDashed='0' divLineDashLen='0' divLineDashGap='0' numberPrefix='' numberSuffix='' chartTopMargin='30' chartBottomMargin='40'  chartLeftMargin='40'  chartRightMargin='40' useRoundEdges='2' legendBorderAlpha='1' >")
-                DsPath = "<dataset seriesName='" & CStr(paramData("Desc")) & "' color='66FF33'>"
+                strBuilder.Append("<chart palette='2'  caption='" & System.Security.SecurityElement.Escape(CStr(paramData("Desc"))) & "' hovercapbg='FFCCFF' toolTipBorder='FFFF99' divLineColor='FFFFFF' divLineAlpha='80' bgcolor='FFFFFF' showShadow='2' showValues='0' canvasBgColor='FFFFFF' canvasBorderColor='FFFFFF' canvasBorderThickness='1' canvasBaseColor='FFFFFF' zeroPlaneColor='FFFFFF' canvasBaseAlpha='50' divLineIsDashed='0' divLineDashLen='0' divLineDashGap='0' numberPrefix='' numberSuffix='' chartTopMargin='30' chartBottomMargin='40'  chartLeftMargin='40'  chartRightMargin='40' useRoundEdges='2' legendBorderAlpha='1' >")
+                DsPath = "<dataset seriesName='" & System.Security.SecurityElement.Escape(CStr(paramData("Desc"))) & "' color='66FF33'>"
                 strBuilder.Append("<categories>")
                 For Each dr As DataRow In dtTemp.Rows
                     strBuilder.Append("<category Label='" & Format(dr("Bmd_Coll"), "dd/MM/yyyy hh:mm:ss tt") & "'/>")

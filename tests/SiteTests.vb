@@ -39,6 +39,7 @@ Public Class SiteTests
             {"doCode", Patient}, {"pt_no", Patient}, {"PdCode", pdCode}, {"Desc", "Test"}}})
         Dim answer As HttpResponseMessage = Client.PostAsync(Site & "/EMR/InvestigationReports.aspx/LabResultChart",
                                                              New StringContent(body, Text.Encoding.UTF8, "application/json")).Result
+        If answer.RequestMessage.RequestUri.AbsolutePath = "/Login.aspx" Then Return Nothing
         Return json.Deserialize(Of Dictionary(Of String, String))(answer.Content.ReadAsStringAsync().Result)("d")
     End Function
 
@@ -50,7 +51,15 @@ Public Class SiteTests
         Assert.DoesNotContain("TxtFromDate", answer.Content.ReadAsStringAsync().Result)
         Assert.Contains("name=""UserName""", SignIn(page, ""))
         Assert.DoesNotContain("TxtFromDate", GetPage(page))
+        ' The chart and the lists answer the signed-in user alone.
+        Sql("INSERT INTO favourite_test VALUES (@p0, 'HB')", Patient)
+        Sql("INSERT INTO lab_result VALUES (@p0, '', 'HB', 'Haemoglobin', '2026-12-10 08:00', 12.5, 0, 0, 0, 0)", Patient)
+        Dim list As String = "/AjaxRequest.aspx?ReqType=EMR_GetLabResults&ptno=" & Patient & "&DoCode=" & Patient
+        Assert.Null(Chart("HB"))
+        Assert.DoesNotContain("Haemoglobin", GetPage(list))
         Assert.Contains("TxtFromDate", SignIn(page, "doctor"))
+        Assert.Contains("<set value='12.5' />", Chart("HB"))
+        Assert.Contains("Haemoglobin", GetPage(list))
     End Sub
 
     <Fact>
@@ -71,6 +80,7 @@ Public Class SiteTests
 
     <Fact>
     Public Sub ChartShowsFavouriteResultsInTimeOrderWithTheirLimits()
+        SignIn("/Login.aspx", "doctor")
         Sql("INSERT INTO favourite_test VALUES (@p0, 'HB')", Patient)
         Sql("INSERT INTO lab_result VALUES (@p0, '', 'HB', 'Haemoglobin', '2026-12-10 08:00', 12.5, 12, 16, 7, 20), " &
             "(@p0, '', 'HB', 'Haemoglobin', '2026-12-08 08:00', 11.2, 12, 16, 7, 20), (@p0, '', 'HB', 'Haemoglobin', '2026-12-12 20:00', 13.1, 12, 16, 7, 20)", Patient)
@@ -85,6 +95,7 @@ Public Class SiteTests
 
     <Fact>
     Public Sub ChartLeavesOutUnsetLimitsAndIsEmptyForOtherTests()
+        SignIn("/Login.aspx", "doctor")
         Sql("INSERT INTO favourite_test VALUES (@p0, 'NA')", Patient)
         Sql("INSERT INTO lab_result VALUES (@p0, '', 'NA', 'Sodium', '2026-12-08 08:00', 140, 0, 0, 0, 0), " &
             "(@p0, '', 'NA', 'Sodium', '2026-12-09 08:00', 138, 0, 0, 0, 0), (@p0, '', 'K', 'Potassium', '2026-12-09 08:00', 4.1, 3.5, 5, 2, 7)", Patient)
@@ -97,6 +108,7 @@ Public Class SiteTests
 
     <Fact>
     Public Sub PendingListHoldsTheGivenStatusInsideTheDays()
+        SignIn("/Login.aspx", "doctor")
         Sql("INSERT INTO investigation VALUES (@p0, 'X-Ray', '2026-12-02 00:00', 2), (@p0, 'CT', '2026-12-03 23:30', 2), " &
             "(@p0, 'MRI', '2026-12-02 10:00', 1), (@p0, 'ECG', '2026-12-01 23:59', 2), (@p0, 'Echo', '2026-12-04 00:00', 2)", Patient)
         Dim list As String = GetPage("/AjaxRequest.aspx?ReqType=EMR_GetPendingInvestigation&ptno=" & Patient &
@@ -107,6 +119,7 @@ Public Class SiteTests
 
     <Fact>
     Public Sub ResultsListFollowsDatesSortModeAdmissionAndTest()
+        SignIn("/Login.aspx", "doctor")
         Sql("INSERT INTO favourite_test VALUES (@p0, 'HB')", Patient)
         Sql("INSERT INTO lab_result VALUES (@p0, 'I1', 'HB', 'Haemoglobin', '2026-11-30 08:00', 10, 12, 16, 0, 0), " &
             "(@p0, 'I1', 'HB', 'Haemoglobin', '2026-12-02 08:00', 11, 12, 16, 0, 0), (@p0, 'I2', 'NA', 'Sodium', '2026-12-03 08:00', 140, 135, 145, 0, 0), " &
