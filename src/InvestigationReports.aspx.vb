@@ -47,7 +47,7 @@ Public Class EMR_InvestigationReports
         If addScriptTag = True Then
             Script = "$(document).ready(function() {   " & Script & "});"
         End If
-        ScriptManager.RegisterClientScriptBlock(DirectCast(Me, Page), Me.[GetType](), Date.Now.ToString("yyyyMMddHHmmss") + CStr(Rnd(1500)), Script, True)
+        ScriptManager.RegisterClientScriptBlock(Me, Me.GetType(), Date.Now.ToString("yyyyMMddHHmmss") + CStr(Rnd(1500)), Script, True)
     End Sub
 
     <WebMethod(EnableSession:=True)>
@@ -56,10 +56,8 @@ Public Class EMR_InvestigationReports
         Dim dtLabResult As New DataTable()
         Dim dtTemp As DataTable
         Dim strBuilder As New StringBuilder()
-        Dim jsonResult As String
         Dim objDB As New GenFunction()
         Dim DsPath As String = ""
-        Dim categoryDt As String
         Dim drExp As Data.DataRow
         Dim drN As Data.DataRow
         Dim drAbn As Data.DataRow
@@ -70,12 +68,12 @@ Public Class EMR_InvestigationReports
         Dim FilterExpression As String = ""
         objDB.CheckSession()
         dtLabResult = objLabResultBLL.FavouriteProcResult(paramData("doCode"), paramData("pt_no"))
-        FilterExpression = "pd_code = '" & Replace(CStr(paramData("PdCode")), "'", "''") & "'"
+        FilterExpression = "pd_code = '" & Replace(paramData("PdCode"), "'", "''") & "'"
         If dtLabResult.Select(FilterExpression).Count > 0 Then
             dtTemp = dtLabResult.Select(FilterExpression).CopyToDataTable
             If dtTemp.Select("").Length > 0 Then
-                strBuilder.Append("<chart palette='2'  caption='" & System.Security.SecurityElement.Escape(CStr(paramData("Desc"))) & "' hovercapbg='FFCCFF' toolTipBorder='FFFF99' divLineColor='FFFFFF' divLineAlpha='80' bgcolor='FFFFFF' showShadow='2' showValues='0' canvasBgColor='FFFFFF' canvasBorderColor='FFFFFF' canvasBorderThickness='1' canvasBaseColor='FFFFFF' zeroPlaneColor='FFFFFF' canvasBaseAlpha='50' divLineIsDashed='0' divLineDashLen='0' divLineDashGap='0' numberPrefix='' numberSuffix='' chartTopMargin='30' chartBottomMargin='40'  chartLeftMargin='40'  chartRightMargin='40' useRoundEdges='2' legendBorderAlpha='1' >")
-                DsPath = "<dataset seriesName='" & System.Security.SecurityElement.Escape(CStr(paramData("Desc"))) & "' color='66FF33'>"
+                strBuilder.Append("<chart palette='2'  caption='" & System.Security.SecurityElement.Escape(paramData("Desc")) & "' hovercapbg='FFCCFF' toolTipBorder='FFFF99' divLineColor='FFFFFF' divLineAlpha='80' bgcolor='FFFFFF' showShadow='2' showValues='0' canvasBgColor='FFFFFF' canvasBorderColor='FFFFFF' canvasBorderThickness='1' canvasBaseColor='FFFFFF' zeroPlaneColor='FFFFFF' canvasBaseAlpha='50' divLineIsDashed='0' divLineDashLen='0' divLineDashGap='0' numberPrefix='' numberSuffix='' chartTopMargin='30' chartBottomMargin='40'  chartLeftMargin='40'  chartRightMargin='40' useRoundEdges='2' legendBorderAlpha='1' >")
+                DsPath = "<dataset seriesName='" & System.Security.SecurityElement.Escape(paramData("Desc")) & "' color='66FF33'>"
                 strBuilder.Append("<categories>")
                 For Each dr As DataRow In dtTemp.Rows
                     strBuilder.Append("<category Label='" & Format(dr("Bmd_Coll"), "dd/MM/yyyy hh:mm:ss tt") & "'/>")
@@ -111,19 +109,18 @@ Public Class EMR_InvestigationReports
 
                 If DAbnormalStart <> "" Then
                     DsPath = DsPath & "<trendlines>"
-                    DsPath = DsPath & "<line startValue='" & CStr(DAbnormalStart) & "'  color='CC0000' displayValue='  PR(Min)'   valueOnRight ='1' dashed='1' />"
+                    DsPath = DsPath & "<line startValue='" & DAbnormalStart & "'  color='CC0000' displayValue='  PR(Min)'   valueOnRight ='1' dashed='1' />"
                     DsPath = DsPath & "</trendlines>"
                 End If
                 If DAbnormalEnd <> "" Then
                     DsPath = DsPath & "<trendlines>"
-                    DsPath = DsPath & "<line startValue='" & CStr(DAbnormalEnd) & "'  color='CC0000' displayValue='  PR(Max)'   valueOnRight ='1' dashed='1' />"
+                    DsPath = DsPath & "<line startValue='" & DAbnormalEnd & "'  color='CC0000' displayValue='  PR(Max)'   valueOnRight ='1' dashed='1' />"
                     DsPath = DsPath & "</trendlines>"
                 End If
 
                 strBuilder.Append(DsPath & "</chart>")
             End If
         End If
-        jsonResult = strBuilder.ToString()
-        Return jsonResult
+        Return strBuilder.ToString()
     End Function
 End Class
